@@ -3,6 +3,30 @@ Option Explicit On
 Imports System.Text
 Module Subs
     Public strData As New StringBuilder(255)
+    ' Settings that pobierz_ini reads from Config.ini and Service.ini
+    Public ini_str, provider, srv_name, reg_name, name_str, log_path_str, admin_str, ip, baudrate, kill_log As String
+    Public cx, cy, comm_we, comm_wy As Integer
+    Public result_path_str, visible, door, save As String
+    ' Log files
+    Public file_name_str, week_no_str, write_str As String
+    ' Licence routines
+    Public prefix, code, chr_str, sn, date_check, SearchChar, lic_data, temp_date, SearchString, data_check As String
+    Public leng, x, int, check_digit, Mypos, z, y, v, temp_check, date_status As Integer
+    ' Form2
+    Public file_stat_int, zmienna_tymczasowa, timer_al, a, check As Integer
+    Public dane, dane2, dane_rfid, dane_rfid2, rfid, rfid_check, imie, firma, data_waznosci, zdjecie As String
+
+    '-------------------------------------------------------
+    'START PROGRAMU
+    '-------------------------------------------------------
+    Public Sub Main()
+        pobierz_ini()
+        get_week_no()
+        make_directory()
+        make_directory_result()
+        start_programu()
+        Application.Run(New Form2)
+    End Sub
     Public Sub pobierz_ini()
         ini_str = GetProfileString("Database", "provider", Application.StartupPath & "\Config.ini")
         If ini_str = "NULL" Then

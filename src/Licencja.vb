@@ -1,0 +1,3 @@
+Public Class Licencja
+    Inherits System.Windows.Forms.Form
+End Class
