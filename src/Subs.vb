@@ -4,7 +4,7 @@ Imports System.Text
 Module Subs
     Public strData As New StringBuilder(255)
     ' Settings that pobierz_ini reads from Config.ini and Service.ini
-    Public ini_str, provider, srv_name, reg_name, name_str, log_path_str, admin_str, ip, baudrate, kill_log As String
+    Public ini_str, provider, srv_name, reg_name, name_str, log_path_str, admin_str, baudrate, kill_log As String
     Public cx, cy, comm_we, comm_wy As Integer
     Public result_path_str, visible, door, save As String
     ' Log files
@@ -80,9 +80,9 @@ Module Subs
         End If
         ini_str = GetProfileString("Main", "baudrate", Application.StartupPath & "\Config.ini")
         If ini_str = "NULL" Then
-            ip = "9600"
+            baudrate = "9600"
         Else
-            ip = ini_str
+            baudrate = ini_str
         End If
         ini_str = GetProfileString("Main", "comm_we", Application.StartupPath & "\Config.ini")
         If ini_str = "NULL" Then
