@@ -155,6 +155,7 @@ Partial Class Form2
         '
         'CreateService
         '
+        Me.CreateService.Enabled = True
         Me.CreateService.Interval = 3000
         '
         'GroupBox1

@@ -223,6 +223,7 @@ Public Class Form2
         ' The closing entry is written before End, because End ends the process at once.
         write_str = "Application Closed"
         write_to_log()
+        koniec_programu()
         End
     End Sub
 

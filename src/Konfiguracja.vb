@@ -44,6 +44,8 @@ Public Class Konfiguracja
                 Application.StartupPath & "\" & ustawienia(i, 1))
         Next
         pobierz_ini()
+        ' pobierz_ini reads log_path back without the separator that make_directory gives it.
+        make_directory()
         Close()
     End Sub
 End Class

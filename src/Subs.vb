@@ -109,7 +109,7 @@ Module Subs
         Else
             result_path_str = ini_str
         End If
-        ini_str = GetProfileString("Main", "log_path", Application.StartupPath & "\Service.ini")
+        ini_str = GetProfileString("Main", "visible", Application.StartupPath & "\Service.ini")
         If ini_str = "NULL" Or ini_str = "" Then
             visible = "YES"
         Else

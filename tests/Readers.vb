@@ -33,8 +33,12 @@ Public Class Readers
         Next
     End Sub
 
-    ''' <summary>Writes the settings and a database holding these Dane rows, then starts Form2 as Sub Main does.</summary>
-    Public Sub Start(ByVal rows As String(,), Optional ByVal save As String = "1", Optional ByVal database As String = "Test.mdb")
+    ''' <summary>
+    ''' Writes the settings (more lines for Config.ini's [Main] in settings) and a database holding
+    ''' these Dane rows, then starts Form2 as Sub Main does.
+    ''' </summary>
+    Public Sub Start(ByVal rows As String(,), Optional ByVal save As String = "1", Optional ByVal database As String = "Test.mdb",
+                     Optional ByVal settings As String = "")
         If Form IsNot Nothing Then Form.Dispose()
         Dim file As String = Path.Combine(Folder, "Test.mdb")
         If IO.File.Exists(file) Then IO.File.Delete(file)
@@ -53,7 +57,7 @@ Public Class Readers
             Next
         End Using
         IO.File.WriteAllText(Path.Combine(Folder, "Config.ini"), "[Database]" & vbCrLf & "provider=Provider=Microsoft.Jet.OLEDB.4.0;Data Source=.\" & database & vbCrLf &
-            "[Main]" & vbCrLf & "comm_we=1" & vbCrLf & "comm_wy=2" & vbCrLf & "baudrate=9600" & vbCrLf)
+            "[Main]" & vbCrLf & "comm_we=1" & vbCrLf & "comm_wy=2" & vbCrLf & "baudrate=9600" & vbCrLf & settings)
         IO.File.WriteAllText(Path.Combine(Folder, "Service.ini"), "[Main]" & vbCrLf & "door=1" & vbCrLf & "save=" & save & vbCrLf)
         pobierz_ini()
         get_week_no()
