@@ -1,9 +1,6 @@
 ' Stand-in for the MSComm ActiveX serial control (AxMSCommLib.AxMSComm), a Windows COM control
 ' that can't be had here. It does the control's work over System.IO.Ports.SerialPort and, like
 ' the control, is invisible at run time.
-Imports System.ComponentModel
-Imports System.IO.Ports
-Imports System.Windows.Forms
 
 Namespace MSCommLib
     Public Enum OnCommConstants As Short

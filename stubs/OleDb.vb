@@ -1,7 +1,6 @@
 ' Stand-in for System.Data.OleDb (OLE DB with Jet), which Mono does not have. It hands the
 ' program's SQL, unchanged, to SQLite through Mono.Data.Sqlite. The database file is the Data
 ' Source of the connection string; parameters bind by position, as OLE DB binds them.
-Imports Mono.Data.Sqlite
 
 Namespace System.Data.OleDb
 

@@ -1,7 +1,3 @@
-Imports System.Diagnostics
-Imports System.IO.Ports
-Imports Mono.Data.Sqlite
-
 ''' <summary>
 ''' Form2 on two virtual reader lines, as the start script joins them: socat makes COM1 and COM2
 ''' in the output folder with reader ends, and the database is made from schema.sql. The lines
