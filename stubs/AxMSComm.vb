@@ -63,8 +63,7 @@ Namespace AxMSCommLib
                 Dim count As Integer = port.BytesToRead
                 If InputLen > 0 Then count = Math.Min(count, InputLen)
                 Dim buffer(count - 1) As Char
-                port.Read(buffer, 0, count)
-                Return New String(buffer)
+                Return New String(buffer, 0, port.Read(buffer, 0, count))
             End Get
         End Property
 
