@@ -18,10 +18,7 @@ Public Class Readers
             lines.Add(Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM" & n & " pty,raw,echo=0,link=reader" & n) With {
                 .WorkingDirectory = Folder, .UseShellExecute = False}))
         Next
-        Dim until As Date = Now.AddSeconds(5)
-        While Not (File.Exists(Path.Combine(Folder, "reader1")) And File.Exists(Path.Combine(Folder, "reader2"))) And Now < until
-            Threading.Thread.Sleep(50)
-        End While
+        Wait(5, Function() File.Exists(Path.Combine(Folder, "reader1")) And File.Exists(Path.Combine(Folder, "reader2")))
         For n As Integer = 1 To 2
             Dim reader As New SerialPort(Path.Combine(Folder, "reader" & n)) With {.Encoding = Text.Encoding.GetEncoding(28591)}
             reader.Open()
@@ -37,7 +34,7 @@ Public Class Readers
                      Optional ByVal settings As String = "")
         If Form IsNot Nothing Then Form.Dispose()
         Dim file As String = Path.Combine(Folder, "Test.mdb")
-        If IO.File.Exists(file) Then IO.File.Delete(file)
+        IO.File.Delete(file)
         Using connection As New SqliteConnection("Data Source=" & file)
             connection.Open()
             Using schema As New SqliteCommand(IO.File.ReadAllText(Path.Combine(Folder, "schema.sql")), connection)
@@ -68,14 +65,21 @@ Public Class Readers
         Dim reader As SerialPort = ends(n - 1)
         reader.Write(text)
         Dim reply As String = ""
-        Dim until As Date = Now.AddSeconds(seconds)
-        While Not reply.EndsWith("OK" & Chr(3)) And Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-            If reader.BytesToRead > 0 Then reply &= reader.ReadExisting()
-        End While
+        Wait(seconds, Function()
+                          If reader.BytesToRead > 0 Then reply &= reader.ReadExisting()
+                          Return reply.EndsWith("OK" & Chr(3))
+                      End Function)
         Return reply
     End Function
+
+    ''' <summary>Runs the program's events until done gives True or the time is up.</summary>
+    Public Sub Wait(ByVal seconds As Double, ByVal done As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(seconds)
+        While Not done() And Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
 
     Public Function Register() As String
         Dim rows As New List(Of String)

@@ -12,14 +12,6 @@ Public Class ScreensTests
         Return Application.OpenForms.OfType(Of T)().Single()
     End Function
 
-    Private Sub Wait(ByVal seconds As Double, ByVal done As Func(Of Boolean))
-        Dim until As Date = Now.AddSeconds(seconds)
-        While Not done() And Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-    End Sub
-
     <Fact>
     Public Sub AboutShowsTheProgramsName()
         readers.Start({{"1001", "Jan Kowalski", "2099-12-31"}}, settings:="name=Brama testowa" & vbCrLf)
@@ -65,7 +57,7 @@ Public Class ScreensTests
         service.Close()
         readers.Start({{"1001", "Jan Kowalski", "2099-12-31"}}, settings:="check=RfidTestService" & vbCrLf & "srv_name=Usluga.exe" & vbCrLf)
         Dim parameters As RegistryKey = Nothing
-        Wait(5, Function()
+        readers.Wait(5, Function()
                     parameters = Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\RfidTestService\Parameters")
                     Return parameters IsNot Nothing AndAlso parameters.GetValue("Application") IsNot Nothing
                 End Function)
@@ -84,7 +76,7 @@ Public Class ScreensTests
             File.WriteAllText(name, "")
         Next
         ' In the first weeks of a year no AppLog is two weeks older than the current week.
-        Wait(15, Function() week < 3 Or Not File.Exists(old))
+        readers.Wait(15, Function() week < 3 Or Not File.Exists(old))
         Assert.Equal(week < 3, File.Exists(old))
         Assert.True(File.Exists(Path.Combine(logs, "AppLog" & week & ".log")))
         Assert.True(File.Exists(Path.Combine(logs, "Error.log")))
