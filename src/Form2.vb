@@ -125,7 +125,7 @@ Public Class Form2
                 ' "AppLog" is six characters, so the number starts at character 7 and runs up to
                 ' ".log". For AppLog12.log, ".log" sits at 9, which gives Mid(…, 7, 2) = "12".
                 file_date_str = Mid(STR_LOG, 7, slash_pos_int)
-                file_date_int = CInt(file_date_str)
+                file_date_int = Val(file_date_str)
 
                 If file_date_int < date_int Then
                     Try
@@ -168,7 +168,7 @@ Public Class Form2
                 If POS_str > 0 And POS_str >= 8 Then
                     slash_pos_int = POS_str - 7
                     file_date_str = Mid(STR_LOG, 7, slash_pos_int)
-                    file_date_int = CInt(file_date_str)
+                    file_date_int = Val(file_date_str)
 
                     If file_date_int < date_int Then
                         Try
@@ -278,6 +278,8 @@ Public Class Form2
 #End Region
 
         Temp = COMM.CommEvent
+        ' Only a receive event brings characters; any other event adds nothing to the badge.
+        dane = ""
         Select Case Temp
             Case MSCommLib.OnCommConstants.comEvReceive
                 dane = COMM.Input
@@ -322,6 +324,8 @@ Public Class Form2
                     p_con.Open() : p_cmd.ExecuteNonQuery() : p_con.Close()
                 Catch
                     error_sub()
+                Finally
+                    p_con.Close()
                 End Try
             End If
             dane_rfid = ""
@@ -338,6 +342,7 @@ Public Class Form2
         Dim str_data, STR_ROUND As String
 
         Temp = COMM2.CommEvent
+        dane2 = ""
         Select Case Temp
             Case MSCommLib.OnCommConstants.comEvReceive
                 dane2 = COMM2.Input
@@ -376,6 +381,8 @@ Public Class Form2
                     p_con.Open() : p_cmd.ExecuteNonQuery() : p_con.Close()
                 Catch
                     error_sub()
+                Finally
+                    p_con.Close()
                 End Try
             End If
             dane_rfid2 = ""
@@ -422,7 +429,10 @@ Public Class Form2
 
                     Try
                         ' If the photo cannot be loaded, the previous image stays on screen.
+                        ' Otherwise the previous one is disposed, which frees its file.
+                        Dim poprzednie_zdjecie As Image = Photo.Image
                         Photo.Image = Bitmap.FromFile(zdjecie)
+                        If poprzednie_zdjecie IsNot Nothing Then poprzednie_zdjecie.Dispose()
                     Catch ex As Exception
 
                     End Try

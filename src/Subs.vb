@@ -211,15 +211,16 @@ Module Subs
     Public Sub make_directory()
         Dim test_str As String
         Dim l As String
+        Dim retried As Boolean
 ' Retry point. If any step fails, the log path is reset to the Log folder under the startup path
-' and the whole check runs again.
+' and the whole check runs once more.
 retry_ID:
         Try
             test_str = Dir(log_path_str, vbDirectory)
             ' Dir returns only the last folder name. Any configured path whose folder is not named
-            ' exactly "Log" makes this create .\Log and rewrite the setting.
+            ' exactly "Log" makes this create the Log folder beside the exe and rewrite the setting.
             If test_str <> "Log" Then
-                MkDir(".\Log")
+                MkDir(System.Windows.Forms.Application.StartupPath & "\Log")
                 l = System.Windows.Forms.Application.StartupPath & "\Log"
                 ' Four string arguments resolve to the kernel32 declaration, which writes. The
                 ' three-argument function of the same name only reads.
@@ -230,14 +231,14 @@ retry_ID:
                 write_str = "Directory LOG created"
                 write_to_log()
             Else
-                WritePrivateProfileString("Main", "log_path", ".\Log", System.Windows.Forms.Application.StartupPath & "\Config.ini")
-                log_path_str = ".\Log\"
+                WritePrivateProfileString("Main", "log_path", log_path_str, System.Windows.Forms.Application.StartupPath & "\Config.ini")
+                log_path_str = log_path_str & "\"
                 write_str = "Directory LOG created"
                 write_to_log()
             End If
         Catch ex As Exception
             log_path_str = System.Windows.Forms.Application.StartupPath & "\Log"
-            GoTo retry_ID
+            If Not retried Then retried = True : GoTo retry_ID
         End Try
     End Sub
     '----------------------------------------------------------------

@@ -47,6 +47,21 @@ Public Class ReadersTests
         Assert.Equal("1001 Wejscie", readers.Register())
     End Sub
 
+    ' A line event (here comEvCD, carrier detect changed) raises OnComm with no new characters.
+    <Theory>
+    <InlineData(1, "1001 Wejscie")>
+    <InlineData(2, "1001 Wyjscie")>
+    Public Sub LineEventBetweenPiecesAddsNothingToTheBadge(ByVal n As Integer, ByVal registered As String)
+        readers.Start({{"1001", "Jan Kowalski", "2099-12-31"}})
+        Assert.Equal("", readers.Send(n, "10", 1))
+        Dim comm As AxMSCommLib.AxMSComm = If(n = 1, readers.Form.COMM, readers.Form.COMM2)
+        comm.CommEvent = 5
+        Dim onComm = GetType(AxMSCommLib.AxMSComm).GetField("OnCommEvent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        CType(onComm.GetValue(comm), EventHandler).Invoke(comm, EventArgs.Empty)
+        Assert.Equal(Stx & "DOOR" & Etx & Stx & "COK" & Etx, readers.Send(n, "01" & vbCr))
+        Assert.Equal(registered, readers.Register())
+    End Sub
+
     <Fact>
     Public Sub SaveZeroRegistersNothing()
         readers.Start({{"1001", "Jan Kowalski", "2099-12-31"}}, save:="0")

@@ -20,6 +20,41 @@ Public Class SubsTests
         Assert.Contains("Application Started", File.ReadAllText(Path.Combine(folder, "Log", "AppLog" & week_no_str & ".log")))
     End Sub
 
+    <Fact>
+    Public Sub MakeDirectoryKeepsAConfiguredLogFolderAndMakesTheDefaultBesideTheExe()
+        Dim folder As String = Application.StartupPath
+        Dim elsewhere As String = Path.Combine(Path.GetTempPath(), "rfid-elsewhere")
+        If Directory.Exists(elsewhere) Then Directory.Delete(elsewhere, True)
+        Directory.CreateDirectory(Path.Combine(elsewhere, "Log"))
+        File.WriteAllText(Path.Combine(folder, "Config.ini"), "[Main]" & vbCrLf & "log_path=" & Path.Combine(elsewhere, "Log") & vbCrLf)
+        pobierz_ini()
+        get_week_no()
+        make_directory()
+        Assert.Contains("log_path=" & Path.Combine(elsewhere, "Log"), File.ReadAllText(Path.Combine(folder, "Config.ini")))
+        Assert.True(File.Exists(Path.Combine(elsewhere, "Log", "Log" & week_no_str & ".log")))
+
+        ' Started from another working folder, with the default log_path.
+        Directory.Delete(Path.Combine(folder, "Log"), True)
+        File.WriteAllText(Path.Combine(folder, "Config.ini"), "")
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(elsewhere, "start")).FullName
+        pobierz_ini()
+        make_directory()
+        Environment.CurrentDirectory = folder
+        Assert.Contains("Directory LOG created", File.ReadAllText(Path.Combine(folder, "Log", "Log" & week_no_str & ".log")))
+    End Sub
+
+    <Fact>
+    Public Sub MakeDirectoryReturnsWhenTheLogFolderCannotBeUsed()
+        Dim logs As String = Path.Combine(Application.StartupPath, "Log")
+        If Directory.Exists(logs) Then Directory.Delete(logs, True)
+        File.WriteAllText(logs, "")
+        log_path_str = logs
+        Dim returned As Boolean = Threading.Tasks.Task.Run(AddressOf make_directory).Wait(5000)
+        File.Delete(logs)
+        Directory.CreateDirectory(logs)
+        Assert.True(returned)
+    End Sub
+
     <Theory>
     <InlineData("TRIAL", "TRIALC214-612")>
     <InlineData("DORLATIA", "DORLATIAC214-904")>
