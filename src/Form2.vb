@@ -316,8 +316,7 @@ Public Class Form2
                 ' The badge goes in as a parameter, while the timestamp is placed in the SQL text
                 ' as a yyyy-MM-dd HH:mm:ss string.
                 Dim SQL As String = "INSERT INTO Rejestr (Data,Numer_przepustki,Status) values ('" & data_status_date & "',?,'" & "Wejscie" & "')"
-                Dim hurt As String = provider
-                Dim p_con As New OleDbConnection(hurt)
+                Dim p_con As New OleDbConnection(provider)
                 Dim p_cmd As New OleDbCommand(SQL, p_con)
                 p_cmd.Parameters.AddWithValue("@Numer_przepustki", If(rfid_check, ""))
                 Try
@@ -373,8 +372,7 @@ Public Class Form2
                 Dim data_status_date As String
                 data_status_date = Format(Now, "yyyy-MM-dd HH:mm:ss")
                 Dim SQL As String = "INSERT INTO Rejestr (Data,Numer_przepustki,Status) values ('" & data_status_date & "',?,'" & "Wyjscie" & "')"
-                Dim hurt As String = provider
-                Dim p_con As New OleDbConnection(hurt)
+                Dim p_con As New OleDbConnection(provider)
                 Dim p_cmd As New OleDbCommand(SQL, p_con)
                 p_cmd.Parameters.AddWithValue("@Numer_przepustki", If(rfid_check, ""))
                 Try
@@ -407,8 +405,7 @@ Public Class Form2
     ''' </summary>
     Private Sub sprawdz_pracownika()
         Dim SQL As String = "Select * from Dane where numer_przepustki=?"
-        Dim hurt As String = provider
-        Dim p_con As New OleDbConnection(hurt)
+        Dim p_con As New OleDbConnection(provider)
         Dim p_cmd As New OleDbCommand(SQL, p_con)
         p_cmd.Parameters.AddWithValue("@numer_przepustki", If(rfid_check, ""))
         Dim A_Read As OleDbDataReader
