@@ -269,25 +269,20 @@ Public Class Form2
     ''' carriage return arrives, then looked up, answered and logged as "Wejscie".
     ''' </summary>
     Private Sub COMM_OnComm(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles COMM.OnComm
-#Region "Declarrations"
+#Region "Declarations"
 
-        Dim Temp As Short
         Dim pos As Integer
-        Dim str_data, STR_ROUND As String
 
 #End Region
 
-        Temp = COMM.CommEvent
         ' Only a receive event brings characters; any other event adds nothing to the badge.
         dane = ""
-        Select Case Temp
+        Select Case COMM.CommEvent
             Case MSCommLib.OnCommConstants.comEvReceive
                 dane = COMM.Input
         End Select
         dane_rfid = dane_rfid & dane
-        str_data = dane_rfid
-        STR_ROUND = Chr(13)
-        pos = InStr(1, str_data, STR_ROUND)
+        pos = InStr(1, dane_rfid, vbCr)
         ' Until a CR arrives, the partial badge stays buffered across events. It is cleared only
         ' after a complete badge has been handled.
         If pos > 0 Then
@@ -302,12 +297,12 @@ Public Class Form2
             If check = 1 And door = "1" Then
                 ' Replies are framed with STX (Chr 2) and ETX (Chr 3). DOOR is sent before COK
                 ' when door is "1".
-                COMM.Output = "" & Chr(2) & "DOOR" & Chr(3) & ""
+                COMM.Output = Chr(2) & "DOOR" & Chr(3)
             End If
             If check = 1 Then
-                COMM.Output = "" & Chr(2) & "COK" & Chr(3) & ""
+                COMM.Output = Chr(2) & "COK" & Chr(3)
             Else
-                COMM.Output = "" & Chr(2) & "CNOK" & Chr(3) & ""
+                COMM.Output = Chr(2) & "CNOK" & Chr(3)
             End If
 
             If save = "1" Then
@@ -336,21 +331,16 @@ Public Class Form2
     ''' logs "Wyjscie".
     ''' </summary>
     Private Sub COMM2_OnComm(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles COMM2.OnComm
-        Dim Temp As Short
         Dim pos As Integer
-        Dim str_data, STR_ROUND As String
 
-        Temp = COMM2.CommEvent
         dane2 = ""
-        Select Case Temp
+        Select Case COMM2.CommEvent
             Case MSCommLib.OnCommConstants.comEvReceive
                 dane2 = COMM2.Input
 
         End Select
         dane_rfid2 = dane_rfid2 & dane2
-        str_data = dane_rfid2
-        STR_ROUND = Chr(13)
-        pos = InStr(1, str_data, STR_ROUND)
+        pos = InStr(1, dane_rfid2, vbCr)
         If pos > 0 Then
             dane_rfid2 = Replace(dane_rfid2, vbCr, "")
             dane_rfid2 = Replace(dane_rfid2, vbLf, "")
@@ -359,13 +349,13 @@ Public Class Form2
             sprawdz_pracownika()
 
             If check = 1 And door = "1" Then
-                COMM2.Output = "" & Chr(2) & "DOOR" & Chr(3) & ""
+                COMM2.Output = Chr(2) & "DOOR" & Chr(3)
             End If
 
             If check = 1 Then
-                COMM2.Output = "" & Chr(2) & "COK" & Chr(3) & ""
+                COMM2.Output = Chr(2) & "COK" & Chr(3)
             Else
-                COMM2.Output = "" & Chr(2) & "CNOK" & Chr(3) & ""
+                COMM2.Output = Chr(2) & "CNOK" & Chr(3)
             End If
 
             If save = "1" Then
