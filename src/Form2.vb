@@ -86,9 +86,9 @@ Public Class Form2
     ''' while Kill_logs is enabled, which Form2_Load does when kill_log is "YES".
     ''' </summary>
     Private Sub Kill_logs_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Kill_logs.Tick
-#Region "DECLARRATIONS"
-        Dim file_name, date_txt, log_path, file_log, STR_LOG, file_date_str, str_search As String
-        Dim POS_str, POS, slash_pos_int, file_date_int, date_int As Integer
+#Region "DECLARATIONS"
+        Dim date_txt, STR_LOG, file_date_str As String
+        Dim POS_log, POS, week_len_int, file_date_int, date_int As Integer
         Dim date_begin_year As Date
         Dim date_begin_year_str As String
 #End Region
@@ -96,12 +96,11 @@ Public Class Form2
 
 #Region "Date Conversion"
         date_txt = Now.Year
-        date_begin_year_str = date_txt & "-" & "01" & "-" & "01" & " " & "00" & ":" & "00" & ":" & "00"
+        date_begin_year_str = date_txt & "-01-01 00:00:00"
         date_begin_year = date_begin_year_str
         ' The week number is counted in whole weeks since 1 January of the current year, the same
         ' scheme the AppLog file names use.
         file_date_str = DateDiff(DateInterval.WeekOfYear, date_begin_year, Now)
-        file_name = "AppLog" & file_date_str & ".log"
 
 #End Region
         file_date_int = CInt(file_date_str)
@@ -109,22 +108,17 @@ Public Class Form2
         ' AppLog7.log and keeps AppLog8.log and later.
         date_int = file_date_int - 2
 
-        log_path = log_path_str
-        STR_LOG = Dir(log_path, vbDirectory)
-        file_log = STR_LOG
-        str_search = "AppLog"
-        POS = InStr(1, file_log, str_search)
+        STR_LOG = Dir(log_path_str, vbDirectory)
+        POS = InStr(1, STR_LOG, "AppLog")
 
         If POS > 0 Then
-            file_log = STR_LOG
-            str_search = ".log"
-            POS_str = InStr(1, file_log, str_search)
+            POS_log = InStr(1, STR_LOG, ".log")
 
-            If POS_str > 0 And POS_str >= 8 Then
-                slash_pos_int = POS_str - 7
+            If POS_log > 0 And POS_log >= 8 Then
+                week_len_int = POS_log - 7
                 ' "AppLog" is six characters, so the number starts at character 7 and runs up to
                 ' ".log". For AppLog12.log, ".log" sits at 9, which gives Mid(…, 7, 2) = "12".
-                file_date_str = Mid(STR_LOG, 7, slash_pos_int)
+                file_date_str = Mid(STR_LOG, 7, week_len_int)
                 file_date_int = Val(file_date_str)
 
                 If file_date_int < date_int Then
@@ -156,18 +150,14 @@ Public Class Form2
         Do Until STR_LOG = ""
 
             STR_LOG = Dir()
-            file_log = STR_LOG
-            str_search = "AppLog"
-            POS = InStr(1, file_log, str_search)
+            POS = InStr(1, STR_LOG, "AppLog")
 
             If POS > 0 Then
-                file_log = STR_LOG
-                str_search = ".log"
-                POS_str = InStr(1, file_log, str_search)
+                POS_log = InStr(1, STR_LOG, ".log")
 
-                If POS_str > 0 And POS_str >= 8 Then
-                    slash_pos_int = POS_str - 7
-                    file_date_str = Mid(STR_LOG, 7, slash_pos_int)
+                If POS_log > 0 And POS_log >= 8 Then
+                    week_len_int = POS_log - 7
+                    file_date_str = Mid(STR_LOG, 7, week_len_int)
                     file_date_int = Val(file_date_str)
 
                     If file_date_int < date_int Then
