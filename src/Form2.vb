@@ -389,8 +389,8 @@ Public Class Form2
         Dim p_cmd As New OleDbCommand(SQL, p_con)
         p_cmd.Parameters.AddWithValue("@numer_przepustki", If(rfid_check, ""))
         Dim A_Read As OleDbDataReader
-        Dim data_ważności_d As DateTime
-        Dim data_ważności_int As Integer
+        Dim data_waznosci_d As DateTime
+        Dim data_waznosci_int As Integer
         Try
 
             p_con.Open()
@@ -428,20 +428,20 @@ Public Class Form2
                         TextBox10.BackColor = Color.Lime
                         check = 1
                     Else
-                        data_ważności_d = (data_waznosci)
+                        data_waznosci_d = data_waznosci
                         ' The day difference counts calendar day boundaries. A pass ending
                         ' tomorrow gives 1 and is allowed, while one ending today gives 0 and is
                         ' refused.
-                        data_ważności_int = CInt(DateDiff(DateInterval.Day, Now, data_ważności_d))
+                        data_waznosci_int = CInt(DateDiff(DateInterval.Day, Now, data_waznosci_d))
 
-                        If data_ważności_int > 0 Then
+                        If data_waznosci_int > 0 Then
                             PictureBox2.BackColor = Color.Lime
                             TextBox9.Text = "WSTĘP WOLNY"
                             TextBox10.Text = "WSTĘP WOLNY"
                             TextBox9.BackColor = Color.Lime
                             TextBox10.BackColor = Color.Lime
                             check = 1
-                        ElseIf data_ważności_int <= 0 Then
+                        ElseIf data_waznosci_int <= 0 Then
                             PictureBox2.BackColor = Color.Red
                             TextBox9.Text = "WSTĘP WZBRONIONY"
                             TextBox10.Text = "WSTĘP WZBRONIONY"
