@@ -30,7 +30,7 @@ Module Subs
     Public Sub pobierz_ini()
         ini_str = GetProfileString("Database", "provider", Application.StartupPath & "\Config.ini")
         If ini_str = "NULL" Then
-            provider = ".\" & "Baza danych.mdb"
+            provider = ".\Baza danych.mdb"
         Else
             provider = ini_str
         End If
@@ -68,7 +68,7 @@ Module Subs
         ' For the path keys an empty value also falls back to the default, because an empty
         ' log_path would put log files in the working folder.
         If ini_str = "NULL" Or ini_str = "" Then
-            log_path_str = ".\" & "Log"
+            log_path_str = ".\Log"
         Else
             log_path_str = ini_str
         End If
@@ -105,7 +105,7 @@ Module Subs
         ' The keys from here down come from Service.ini, not Config.ini.
         ini_str = GetProfileString("Main", "result_path", Application.StartupPath & "\Service.ini")
         If ini_str = "NULL" Or ini_str = "" Then
-            result_path_str = ".\" & "Result"
+            result_path_str = ".\Result"
         Else
             result_path_str = ini_str
         End If
@@ -129,7 +129,7 @@ Module Subs
         End If
     End Sub
     '-------------------------------------------------------
-    'WYPISANIE B£ÊDU JE¯ELI POJAWI£ SE£ B£¥D :)
+    'WYPISANIE BŁĘDU JEŻELI POJAWIŁ SIĘ BŁĄD :)
     '-------------------------------------------------------
     Public Sub error_sub()
         ' This must be called while Err still holds the failure. log_path_str needs a trailing
