@@ -185,7 +185,7 @@ Module Subs
 
     Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
 
-    Function WritePrivateProfileString(ByVal AppName As String, _
+    Function ReadProfileString(ByVal AppName As String, _
     ByVal KeyName As String, _
     ByVal FileName As String) As String
 
@@ -193,16 +193,14 @@ Module Subs
         Dim s As String = Space(255)
         r = GetPrivateProfileString(AppName, KeyName, _
         "NULL", s, 255, FileName)
-        WritePrivateProfileString = Left(s, r)
+        ReadProfileString = Left(s, r)
     End Function
 
     Function SetProfileString(ByVal AppName As String, _
     ByVal KeyName As String, ByVal StrValue As String, _
     ByVal FileName As String) As Integer
 
-        Dim r As Integer
-        r = WritePrivateProfileString(AppName, KeyName, StrValue, FileName)
-        SetProfileString = r
+        SetProfileString = WritePrivateProfileString(AppName, KeyName, StrValue, FileName)
     End Function
 
     '----------------------------------------------------------------
@@ -210,7 +208,7 @@ Module Subs
     '----------------------------------------------------------------
     Public Sub make_directory()
         Dim test_str As String
-        Dim l As String
+        Dim log_dir_str As String
         Dim retried As Boolean
 ' Retry point. If any step fails, the log path is reset to the Log folder under the startup path
 ' and the whole check runs once more.
@@ -221,13 +219,11 @@ retry_ID:
             ' exactly "Log" makes this create the Log folder beside the exe and rewrite the setting.
             If test_str <> "Log" Then
                 MkDir(System.Windows.Forms.Application.StartupPath & "\Log")
-                l = System.Windows.Forms.Application.StartupPath & "\Log"
-                ' Four string arguments resolve to the kernel32 declaration, which writes. The
-                ' three-argument function of the same name only reads.
-                WritePrivateProfileString("Main", "log_path", l, System.Windows.Forms.Application.StartupPath & "\Config.ini")
+                log_dir_str = System.Windows.Forms.Application.StartupPath & "\Log"
+                WritePrivateProfileString("Main", "log_path", log_dir_str, System.Windows.Forms.Application.StartupPath & "\Config.ini")
                 ' The trailing backslash lets error_sub and start_programu append file names
                 ' directly.
-                log_path_str = l & "\"
+                log_path_str = log_dir_str & "\"
                 write_str = "Directory LOG created"
                 write_to_log()
             Else
