@@ -229,19 +229,17 @@ Public Class Form2
     ''' needs write access to HKLM and an existing service key, otherwise nothing is written.
     ''' </summary>
     Private Sub CreateService_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CreateService.Tick
-        Dim ret_val As Integer
-        ret_val = 1
         Try
-            Dim Registry As Microsoft.Win32.RegistryKey
-            Registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\" & reg_name & "\", True)
+            Dim reg_key As Microsoft.Win32.RegistryKey
+            reg_key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\" & reg_name & "\", True)
 
-            Registry.CreateSubKey("Parameters")
-            Registry.Close()
+            reg_key.CreateSubKey("Parameters")
+            reg_key.Close()
 
-            Registry = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\" & reg_name & "\Parameters", True)
-            Registry.SetValue("AppDirectory", System.Windows.Forms.Application.StartupPath)
-            Registry.SetValue("Application", System.Windows.Forms.Application.StartupPath & "\" & srv_name)
-            Registry.Close()
+            reg_key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\" & reg_name & "\Parameters", True)
+            reg_key.SetValue("AppDirectory", System.Windows.Forms.Application.StartupPath)
+            reg_key.SetValue("Application", System.Windows.Forms.Application.StartupPath & "\" & srv_name)
+            reg_key.Close()
         Catch ex As Exception
 
         End Try
