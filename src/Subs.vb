@@ -218,8 +218,8 @@ retry_ID:
             ' Dir returns only the last folder name. Any configured path whose folder is not named
             ' exactly "Log" makes this create the Log folder beside the exe and rewrite the setting.
             If test_str <> "Log" Then
-                MkDir(System.Windows.Forms.Application.StartupPath & "\Log")
                 log_dir_str = System.Windows.Forms.Application.StartupPath & "\Log"
+                MkDir(log_dir_str)
                 WritePrivateProfileString("Main", "log_path", log_dir_str, System.Windows.Forms.Application.StartupPath & "\Config.ini")
                 ' The trailing backslash lets error_sub and start_programu append file names
                 ' directly.
